@@ -1,0 +1,5 @@
+''' <summary>
+''' Attribute modifiers, kept by clsI12 as AttribMods. None of its members is used yet.
+''' </summary>
+Public Class Modifiers
+End Class
