@@ -269,6 +269,7 @@ Public Class uiComboBox
         Using B As New SolidBrush(TextColor)
             g.DrawString(Mytext, pFont, B, rBounds, TextStyle)
         End Using
+        TextStyle.Dispose()
     End Sub
     Protected Overrides Sub onDraw()
         If bmBuffer Is Nothing Then Exit Sub

@@ -166,6 +166,7 @@ Public MustInherit Class uiObject
             End If
             DrawAt(pTextColor, 0, 0)
         End Using
+        TextStyle.Dispose()
     End Sub
 
     ''' <summary>
