@@ -22,7 +22,7 @@ Module Strap
                 If Zlib.CheckTag(AddSlash(Application.StartupPath) & "MHD.mhz") Then
                     ' A result of zero or less skips tagging and deleting, so the archive stays
                     ' beside the launcher and nothing is reported.
-                    If Not (Zlib.UnPack((Application.StartupPath), (AddSlash(Application.StartupPath) & "MHD.mhz"), uDate, uTag) <= 0) Then
+                    If Zlib.UnPack(Application.StartupPath, AddSlash(Application.StartupPath) & "MHD.mhz", uDate, uTag) > 0 Then
                         ' The archive is only tagged and deleted once the main executable exists
                         ' after unpacking.
                         If IO.File.Exists(AddSlash(Application.StartupPath) & "Hero Designer.exe") Then
