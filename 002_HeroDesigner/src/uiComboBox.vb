@@ -214,9 +214,9 @@ Public Class uiComboBox
         Me.SetRegion()
     End Sub
     Protected Sub DrawItem(ByRef g As Graphics, ByVal Index As Integer, ByVal rBounds As Rectangle, ByVal MainBox As Boolean)
-        Dim REct As Rectangle
+        Dim ImageBounds As Rectangle
         Dim BackColor As Color = pBackColor
-        Dim Mytext As String
+        Dim MyText As String
         Dim TextColor As Color = pTextColor
         ' Hover colours apply only to dropdown rows. The closed box always uses pBackColor.
         If Index = pHoverIndex And Index > -1 And MainBox = False Then
@@ -228,22 +228,22 @@ Public Class uiComboBox
         Using B As New SolidBrush(BackColor)
             g.FillRectangle(B, rBounds)
         End Using
-        Mytext = ""
+        MyText = ""
         ' -1 draws the placeholder text instead of an item.
         If Index < 0 Then
-            Mytext = myEmptyText
+            MyText = myEmptyText
         Else
             With Items(Index)
-                Mytext = .Text
+                MyText = .Text
                 If .bmImage Is Nothing = False Then
                     ' The image sits at the left, centred vertically. For example, row 16 and
                     ' image 12 gives a 2 pixel offset. The text area then starts one pixel right
                     ' of the image.
-                    REct.Size = .bmImage.Size
-                    REct.X = rBounds.X + 1
-                    REct.Y = rBounds.Y + ((rBounds.Height - REct.Height) / 2)
-                    rBounds.Width -= REct.Width + 1
-                    rBounds.X = REct.Right + 1
+                    ImageBounds.Size = .bmImage.Size
+                    ImageBounds.X = rBounds.X + 1
+                    ImageBounds.Y = rBounds.Y + ((rBounds.Height - ImageBounds.Height) / 2)
+                    rBounds.Width -= ImageBounds.Width + 1
+                    rBounds.X = ImageBounds.Right + 1
                 End If
             End With
         End If
@@ -255,19 +255,19 @@ Public Class uiComboBox
                 ' Measured with double the box size so the measurement is not cut to the box. If
                 ' the text is wider than the space left, the image is dropped and the text gets
                 ' the full width back.
-                CheckWidth = g.MeasureString(Mytext, pFont, New Size(rBounds.Size.Width * 2, rBounds.Size.Height * 2), TextStyle).Width
+                CheckWidth = g.MeasureString(MyText, pFont, New Size(rBounds.Size.Width * 2, rBounds.Size.Height * 2), TextStyle).Width
                 If rBounds.Width < CheckWidth Then
-                    rBounds.Width += REct.Width + 1
-                    rBounds.X -= REct.Width + 1
+                    rBounds.Width += ImageBounds.Width + 1
+                    rBounds.X -= ImageBounds.Width + 1
                 Else
-                    g.DrawImageUnscaled(Items(Index).bmImage, REct.Location)
+                    g.DrawImageUnscaled(Items(Index).bmImage, ImageBounds.Location)
                 End If
             Else
-                g.DrawImageUnscaled(Items(Index).bmImage, REct.Location)
+                g.DrawImageUnscaled(Items(Index).bmImage, ImageBounds.Location)
             End If
         End If
         Using B As New SolidBrush(TextColor)
-            g.DrawString(Mytext, pFont, B, rBounds, TextStyle)
+            g.DrawString(MyText, pFont, B, rBounds, TextStyle)
         End Using
         TextStyle.Dispose()
     End Sub
@@ -325,8 +325,7 @@ Public Class uiComboBox
                     Using B As New Pen(Color.FromArgb(128, pBorderColor.R, pBorderColor.G, pBorderColor.B), 1)
                         G.DrawLine(B, ItemBounds.X, ItemBounds.Top - 1, ItemBounds.Right - 1, ItemBounds.Top - 1)
                     End Using
-                    Dim ItemCount As Integer = Items.Length - 1
-                    For I As Integer = 0 To ItemCount
+                    For I As Integer = 0 To Items.Length - 1
                         Me.DrawItem(G, I, ItemBounds, False)
                         ItemBounds.Y += ItemBounds.Height
                     Next
