@@ -12,7 +12,7 @@ Public Class ZlibTests
             Writer.Write("MHDZ")
             Writer.Write(0)
             Writer.Write(New Date(2026, 12, 1).ToBinary())
-            Writer.Write("Issue 7")
+            Writer.Write("December update")
             Writer.Write(Files.Count)
             For Each Item In Files
                 Dim Data() As Byte = Text.Encoding.UTF8.GetBytes(Item.Value)
@@ -41,7 +41,7 @@ Public Class ZlibTests
         Assert.Equal("new readme", File.ReadAllText(Path.Combine(Folder, "readme.txt")))
         Assert.Equal("entities", File.ReadAllText(Path.Combine(Folder, "Data", "I12.mhd")))
         Assert.Equal(New Date(2026, 12, 1), uDate)
-        Assert.Equal("Issue 7", uTag)
+        Assert.Equal("December update", uTag)
         Zlib.TagPack(Pack, -1)
         Assert.False(Zlib.CheckTag(Pack))
     End Sub
